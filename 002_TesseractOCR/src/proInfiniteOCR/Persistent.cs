@@ -1,0 +1,9 @@
+namespace proInfiniteOCR
+{
+    /// <summary>
+    /// Persistent settings held by Config. Its callers only create it.
+    /// </summary>
+    class Persistent
+    {
+    }
+}
