@@ -10,10 +10,8 @@ Public Class frmMain
     Dim strResultPath As String
 
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        GetSetting()
-        ' This runs after GetSetting, so any pt= line in the settings file is replaced by Alarm1
-        ' here.
         strResultPath = "Alarm1"
+        GetSetting()
         ' Load runs one pass with the settings as they stand, and the End below stops the
         ' application right after it, so the form is never shown.
         Process()
@@ -22,7 +20,7 @@ Public Class frmMain
     Private Sub Process()
         ' Since GetSetting() get All Required Data , We Starts reading Raws
 
-        Dim di As New IO.DirectoryInfo("C:\Infinite\RawAlarm\")
+        Dim di As New IO.DirectoryInfo("C:/Infinite/RawAlarm/")
         Dim aryFi As IO.FileInfo() = di.GetFiles("*.bmp")
         Dim fi As IO.FileInfo
 
@@ -35,18 +33,8 @@ Public Class frmMain
         ' With an empty list the index is -1 and this throws.
         Dim lastItems As String = lstFile.Items(lstFile.Items.Count - 1).ToString
 
-        ' These assignments replace the values GetSetting loaded, so Execute always uses this crop
-        ' and band.
-        intCropX = 262
-        intCropY = 50
-        intCropWidth = 282
-        intCropHeight = 18
-        intScaleMin = 764
-        intScaleMax = 766
-        strStyle = "WhiteOnBlack"
 
-
-        Dim StrImagePath As String = "C:\Infinite\RawAlarm\" & lastItems
+        Dim StrImagePath As String = "C:/Infinite/RawAlarm/" & lastItems
         picResult.Image = System.Drawing.Image.FromFile(StrImagePath)
 
         ' Pixels are set on a new Bitmap copy rather than on the image read from disk, and the
@@ -65,9 +53,8 @@ Public Class frmMain
 
                 LongIt = colR + colG + colB
 
-                ' The band is strict on both ends and R+G+B runs from 0 to 765, so 764 and 766
-                ' keep only sums of exactly 765, which is pure white. A min or max of 0 or less
-                ' leaves every pixel unchanged.
+                ' The band is strict on both ends. A min or max of 0 or less leaves every pixel
+                ' unchanged.
                 If intScaleMin > 0 And intScaleMax > 0 Then
                     If strStyle = "BlackOnWhite" Then
                         If LongIt > intScaleMin And LongIt < intScaleMax Then
@@ -91,7 +78,7 @@ Public Class frmMain
 
 
         Dim strSavingPath As String = ""
-        Dim strPath As String = "C:\Infinite\" & strResultPath & "\"
+        Dim strPath As String = "C:/Infinite/" & strResultPath & "/"
         ' File names are unique only to the hundredth of a second, so two saves within the same
         ' hundredth share a name.
         strSavingPath = strPath & "Alarm_" & Date.Now.ToString("yyyy-MM-dd_HH-mm-ss-ff") & ".jpg"
@@ -144,7 +131,7 @@ Public Class frmMain
     Private Sub ProcessCustom()
         ' Since GetSetting() get All Required Data , We Starts reading Raws
 
-        Dim di As New IO.DirectoryInfo("C:\Infinite\RawAlarm\")
+        Dim di As New IO.DirectoryInfo("C:/Infinite/RawAlarm/")
         Dim aryFi As IO.FileInfo() = di.GetFiles("*.bmp")
         Dim fi As IO.FileInfo
 
@@ -155,7 +142,7 @@ Public Class frmMain
 
         Dim lastItems As String = lstFile.Items(lstFile.Items.Count - 1).ToString
 
-        Dim StrImagePath As String = "C:\Infinite\RawAlarm\" & lastItems
+        Dim StrImagePath As String = "C:/Infinite/RawAlarm/" & lastItems
         picResult.Image = System.Drawing.Image.FromFile(StrImagePath)
 
         Dim imgMain As New Bitmap(picResult.Image)
@@ -188,7 +175,7 @@ Public Class frmMain
 
 
         Dim strSavingPath As String = ""
-        Dim strPath As String = "C:\Infinite\Alarm\"
+        Dim strPath As String = "C:/Infinite/Alarm/"
         strSavingPath = strPath & "Alarm_" & Date.Now.ToString("yyyy-MM-dd_HH-mm-ss-ff") & ".jpg"
         picResult.Image.Save(strSavingPath, System.Drawing.Imaging.ImageFormat.Jpeg)
 
@@ -214,7 +201,7 @@ Public Class frmMain
     ''' C:\Infinite\Alarm\, whatever strResultPath holds.
     ''' </summary>
     Private Sub ProcessSelected(strLastItem As String)
-        Dim StrImagePath As String = "C:\Infinite\RawAlarm\" & strLastItem
+        Dim StrImagePath As String = "C:/Infinite/RawAlarm/" & strLastItem
         picResult.Image = System.Drawing.Image.FromFile(StrImagePath)
 
         Dim imgMain As New Bitmap(picResult.Image)
@@ -251,7 +238,7 @@ Public Class frmMain
 
 
         Dim strSavingPath As String = ""
-        Dim strPath As String = "C:\Infinite\Alarm\"
+        Dim strPath As String = "C:/Infinite/Alarm/"
         strSavingPath = strPath & "Alarm_" & Date.Now.ToString("yyyy-MM-dd_HH-mm-ss-ff") & ".jpg"
         picResult.Image.Save(strSavingPath, System.Drawing.Imaging.ImageFormat.Jpeg)
 
@@ -414,7 +401,7 @@ Public Class frmMain
     End Sub
 
     Private Sub btnStart_Click(sender As Object, e As EventArgs) Handles btnStart.Click
-        Dim di As New IO.DirectoryInfo("C:\Infinite\RawAlarm\")
+        Dim di As New IO.DirectoryInfo("C:/Infinite/RawAlarm/")
         Dim aryFi As IO.FileInfo() = di.GetFiles("*.bmp")
         Dim fi As IO.FileInfo
 
