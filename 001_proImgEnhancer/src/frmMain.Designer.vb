@@ -61,6 +61,7 @@ Partial Class frmMain
         Me.lstFile.FormattingEnabled = True
         Me.lstFile.Location = New System.Drawing.Point(12, 202)
         Me.lstFile.Name = "lstFile"
+        Me.lstFile.Sorted = True
         Me.lstFile.Size = New System.Drawing.Size(287, 95)
         Me.lstFile.TabIndex = 6
         '

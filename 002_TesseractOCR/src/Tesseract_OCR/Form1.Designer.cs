@@ -48,6 +48,7 @@ namespace Tesseract_OCR
             this.lstFile.FormattingEnabled = true;
             this.lstFile.Location = new System.Drawing.Point(12, 169);
             this.lstFile.Name = "lstFile";
+            this.lstFile.Sorted = true;
             this.lstFile.Size = new System.Drawing.Size(259, 56);
             this.lstFile.TabIndex = 2;
             // 

@@ -25,7 +25,7 @@ namespace Tesseract_OCR
         /// Folder scanned for *.jpg captures at startup. Proccess treats the last listed file as
         /// the newest capture.
         /// </summary>
-        string strSourcePath = @"C:\Infinite\Alarm2";
+        string strSourcePath = "C:/Infinite/Alarm2";
 
         /// <summary>
         /// tessdata folder for the startup run. btOCR_Click and btnStart_Click each use a different
@@ -34,7 +34,7 @@ namespace Tesseract_OCR
         string strResourcesPath = "C:/ProgramData/MyInf/all/reg2/tessdata";
 
         string strLibraryLinkedID = "";
-        string strEnhancerPath = @"C:\ProgramData\MyInf\all\en2\";
+        string strEnhancerPath = "C:/ProgramData/MyInf/all/en2/";
         /// <summary>
         /// Put in parentheses before every logged data value, e.g. "(2)E123".
         /// </summary>
@@ -382,8 +382,8 @@ namespace Tesseract_OCR
         }
 
         /// <summary>
-        /// Throws if the folder is missing. Proccess relies on the order Directory.GetFiles
-        /// returns, taking the last item.
+        /// Throws if the folder is missing. lstFile is sorted, so Proccess takes the last name,
+        /// the newest.
         /// </summary>
         private void Files()
         {
@@ -477,7 +477,7 @@ namespace Tesseract_OCR
                 DBClsLocal.RunInsertDeleteUpdateQry(sql);
 
                 // The enhancer runs as a separate process, and this one exits at once.
-                System.Diagnostics.Process.Start(strEnhancerPath+"proImgEnhancer.exe");
+                System.Diagnostics.Process.Start(Path.GetFullPath(strEnhancerPath + "proImgEnhancer.exe"));
 
                 System.Environment.Exit(0);
 
@@ -840,11 +840,11 @@ namespace Tesseract_OCR
                 }
                 else
                 {
-                    string[] words = item.Split('\\');
+                    string[] words = item.Split('\\', '/');
 
                     // Keeps only the last path segment, e.g. C:\Infinite\Alarm2\a.jpg becomes
                     // alarm\a.jpg.
-                    System.IO.File.Copy(item, @"alarm\" + words[words.Length - 1], true);
+                    System.IO.File.Copy(item, "alarm/" + words[words.Length - 1], true);
                     sql = "insert into tbl_alarm (alarm_code, alarm, file, date, time, data) values (";
                     sql = sql + "@alarm_code, ";
                     sql = sql + "@alarm, ";
