@@ -15,7 +15,8 @@ using Xunit;
 namespace Tesseract_OCR.Tests
 {
     /// <summary>
-    /// A working folder as run.sh lays it out, the database's tables emptied and the queue purged.
+    /// A working folder as run.sh lays it out, made the current folder, the database's tables
+    /// emptied and the queue drained.
     /// </summary>
     public class Ocr : IDisposable
     {
