@@ -61,9 +61,10 @@ workdir() {
   cp -r "$enhancer/." "$w/C:/ProgramData/MyInf/all/en2/"
 }
 
-# Windows Forms needs a display: Xvfb where there is none.
+# Windows Forms needs a display: Xvfb where there is none, kept until every program started under
+# it has ended (the enhancer that the OCR starts too): they all hold the pipe to cat open till then.
 display() {
-  if [ -n "${DISPLAY:-}" ]; then "$@"; else xvfb-run -a "$@"; fi
+  if [ -n "${DISPLAY:-}" ]; then "$@"; else xvfb-run -a bash -o pipefail -c '"$@" | cat' bash "$@"; fi
 }
 
 case "${1:-}" in
