@@ -84,9 +84,10 @@ Public Class Enhancer
         Return Function() text
     End Function
 
-    ''' <summary>The built enhancer, run from its start in the working folder.</summary>
+    ''' <summary>The built enhancer, run from its start in the working folder, that tells of no error.</summary>
     Protected Function StartEnhancer() As Integer
-        Using p = Process.Start(New ProcessStartInfo("mono", Path.Combine(Top, "001_proImgEnhancer/src/bin/Debug/net48/proImgEnhancer.exe")) With {.UseShellExecute = False})
+        Using p = Process.Start(New ProcessStartInfo("mono", Path.Combine(Top, "001_proImgEnhancer/src/bin/Debug/net48/proImgEnhancer.exe")) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Assert.Equal("", p.StandardOutput.ReadToEnd())
             Assert.True(p.WaitForExit(60000))
             Return p.ExitCode
         End Using

@@ -4,6 +4,8 @@ Public Class Jobs
     <Fact>
     Public Sub StartupPassTakesTheNewestCaptureIntoThePtFolder()
         Settings("cx=10", "cy=2", "cw=20", "ch=6", "min=300", "max=600", "st=wb", "pt=Alarm2", "ts=")
+        Assert.Equal(0, StartEnhancer())
+        Assert.Empty(Directory.GetFiles("C:/Infinite/Alarm2"))
         Raw("Alarm_1.bmp", Gray(200), Gray(200), Gray(200), Gray(200))
         Raw("Alarm_2.bmp", Gray(100), Gray(150), Gray(200), Gray(100))
         Raw("Alarm_0.bmp", Gray(200), Gray(200), Gray(200), Gray(200))

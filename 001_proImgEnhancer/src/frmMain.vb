@@ -30,7 +30,8 @@ Public Class frmMain
         Next
 
         ' This takes the last entry in lstFile, which also holds names added by earlier calls.
-        ' With an empty list the index is -1 and this throws.
+        ' With no capture listed there is nothing to process.
+        If lstFile.Items.Count = 0 Then Exit Sub
         Dim lastItems As String = lstFile.Items(lstFile.Items.Count - 1).ToString
 
 
@@ -97,7 +98,7 @@ Public Class frmMain
             ' The image loaded with FromFile keeps its file open until it is disposed. It must be
             ' released here before Destination is saved over that same path.
             Image.Dispose()
-            Destination.Save(strResultFile)
+            Destination.Save(strResultFile, System.Drawing.Imaging.ImageFormat.Jpeg)
         End Using
         '' End Of Crop Section
         ' End Of Processing part
@@ -118,7 +119,7 @@ Public Class frmMain
         Using g As Graphics = Graphics.FromImage(Destination)
             g.DrawImage(Image, New Rectangle(0, 0, Source.Width, Source.Height), Source, GraphicsUnit.Pixel)
             Image.Dispose()
-            Destination.Save(strResultFile)
+            Destination.Save(strResultFile, System.Drawing.Imaging.ImageFormat.Jpeg)
         End Using
         lngCropY = lngCropY + intCropHeight
         intQty = intQty - 1
@@ -140,6 +141,7 @@ Public Class frmMain
             lstFile.Items.Add(fi.Name)
         Next
 
+        If lstFile.Items.Count = 0 Then Exit Sub
         Dim lastItems As String = lstFile.Items(lstFile.Items.Count - 1).ToString
 
         Dim StrImagePath As String = "C:/Infinite/RawAlarm/" & lastItems
@@ -189,7 +191,7 @@ Public Class frmMain
         Using g As Graphics = Graphics.FromImage(Destination)
             g.DrawImage(Image, New Rectangle(0, 0, Source.Width, Source.Height), Source, GraphicsUnit.Pixel)
             Image.Dispose()
-            Destination.Save(strResultFile)
+            Destination.Save(strResultFile, System.Drawing.Imaging.ImageFormat.Jpeg)
         End Using
         '' End Of Crop Section
 
@@ -252,7 +254,7 @@ Public Class frmMain
         Using g As Graphics = Graphics.FromImage(Destination)
             g.DrawImage(Image, New Rectangle(0, 0, Source.Width, Source.Height), Source, GraphicsUnit.Pixel)
             Image.Dispose()
-            Destination.Save(strResultFile)
+            Destination.Save(strResultFile, System.Drawing.Imaging.ImageFormat.Jpeg)
         End Using
         '' End Of Crop Section
 
