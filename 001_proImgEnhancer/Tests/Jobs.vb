@@ -97,6 +97,12 @@ Public Class Jobs
                 Assert.True(bmp.GetPixel(10, 5).R > 215)
             End Using
         Next
+
+        ' A second start lists each capture again and starts the bar again.
+        message = CloseMessageBox()
+        Click(form, "btnStart_Click")
+        Assert.Equal("Done", message())
+        Assert.Equal(4, form.ProgressBar1.Value)
     End Sub
 
     <Fact>

@@ -413,6 +413,7 @@ Public Class frmMain
             lstFile.Items.Add(fi.Name)
         Next
         ProgressBar1.Maximum = lstFile.Items.Count
+        ProgressBar1.Value = 0
 
         For i As Integer = 0 To lstFile.Items.Count - 1
 

@@ -87,6 +87,14 @@ namespace Tesseract_OCR.Tests
             return Db.GetRecords("select * from tbl_alarm order by id");
         }
 
+        /// <summary>The memory this process holds, in MB.</summary>
+        protected static long Memory()
+        {
+            GC.Collect();
+            GC.WaitForPendingFinalizers();
+            return Process.GetCurrentProcess().WorkingSet64 >> 20;
+        }
+
         protected void NoLabel()
         {
             Assert.Throws<MessageQueueException>(() => Queue.Receive(TimeSpan.FromSeconds(1)));
@@ -270,19 +278,27 @@ namespace Tesseract_OCR.Tests
         {
             var form = Form();
             string text = Capture("Alarm_1.jpg", "E1234 DOOR OPEN");
-            Capture("Alarm_2.jpg", "");
+            for (int i = 2; i <= 10; i++) Capture("Alarm_" + i + ".jpg", "");
             Call(form, "Files");
             var message = CloseMessageBox();
 
             Call(form, "btnStart_Click", null, EventArgs.Empty);
 
             Assert.Equal("Done", message());
-            Assert.Equal(2, Get<ProgressBar>(form, "progressBar1").Value);
+            Assert.Equal(10, Get<ProgressBar>(form, "progressBar1").Value);
             Assert.Equal(new[] { "Alarm_1.jpg" }, Directory.GetFiles("alarm").Select(Path.GetFileName));
             var row = Alarms().Rows.Cast<System.Data.DataRow>().Single();
             Assert.Equal("E1234 DOOR OPEN", row["alarm_code"]);
             Assert.Equal(text, Path.GetFullPath((string)row["file"]));
             NoLabel();
+
+            // A second start runs the bar again, and keeps nothing of each file's reading.
+            long before = Memory();
+            message = CloseMessageBox();
+            Call(form, "btnStart_Click", null, EventArgs.Empty);
+            Assert.Equal("Done", message());
+            Assert.Equal(10, Get<ProgressBar>(form, "progressBar1").Value);
+            Assert.True(Memory() - before < 20, (Memory() - before) + " MB");
         }
     }
 }

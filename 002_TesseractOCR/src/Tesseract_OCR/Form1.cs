@@ -784,6 +784,7 @@ namespace Tesseract_OCR
         private void btnStart_Click(object sender, EventArgs e)
         {
             progressBar1.Maximum = lstFile.Items.Count;
+            progressBar1.Value = 0;
 
             string sql;
 
@@ -802,6 +803,9 @@ namespace Tesseract_OCR
                 txtResult.Text = result.GetText();
 
                 strTemp = result.GetText();
+                result.Dispose();
+                ocr.Dispose();
+                image.Dispose();
 
                 string strTest = txtResult.Text;
 
