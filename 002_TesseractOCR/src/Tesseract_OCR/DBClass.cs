@@ -29,13 +29,19 @@ namespace Tesseract_OCR
 
             cmd.Connection = cn;
             cmd.CommandText = sql;
-            cmd.ExecuteNonQuery();
             try
             {
-                cn.Close();
+                cmd.ExecuteNonQuery();
             }
-            catch
+            finally
             {
+                try
+                {
+                    cn.Close();
+                }
+                catch
+                {
+                }
             }
 
             var str = DateTime.Now.ToString("T");

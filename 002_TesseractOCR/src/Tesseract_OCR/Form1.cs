@@ -133,6 +133,9 @@ namespace Tesseract_OCR
                 string strTemp;
 
                 strTemp = result.GetText();
+                result.Dispose();
+                ocr.Dispose();
+                image.Dispose();
 
                 string strTest = txtResult.Text;
 
@@ -503,6 +506,9 @@ namespace Tesseract_OCR
             txtResult.Text = result.GetText();
 
             strTemp = result.GetText();
+            result.Dispose();
+            ocr.Dispose();
+            image.Dispose();
 
             string strTest = txtResult.Text;
 
@@ -722,9 +728,11 @@ namespace Tesseract_OCR
         /// </summary>
         private void PushMessage(string strLabel, string strMessage, string strQueuePath)
         {
-            System.Messaging.MessageQueue oQ = new System.Messaging.MessageQueue(strQueuePath);
-            System.Messaging.Message m = new System.Messaging.Message(strMessage);
-            oQ.Send(m, strLabel);
+            using (System.Messaging.MessageQueue oQ = new System.Messaging.MessageQueue(strQueuePath))
+            using (System.Messaging.Message m = new System.Messaging.Message(strMessage))
+            {
+                oQ.Send(m, strLabel);
+            }
         }
 
         /// <summary>
