@@ -298,7 +298,8 @@ namespace Tesseract_OCR.Tests
             Call(form, "btnStart_Click", null, EventArgs.Empty);
             Assert.Equal("Done", message());
             Assert.Equal(10, Get<ProgressBar>(form, "progressBar1").Value);
-            Assert.True(Memory() - before < 20, (Memory() - before) + " MB");
+            long grown = Memory() - before;
+            Assert.True(grown < 20, grown + " MB");
         }
     }
 }

@@ -854,8 +854,8 @@ namespace Tesseract_OCR
                 {
                     string[] words = item.Split('\\', '/');
 
-                    // Keeps only the last path segment, e.g. C:\Infinite\Alarm2\a.jpg becomes
-                    // alarm\a.jpg.
+                    // Keeps only the last path segment, e.g. C:/Infinite/Alarm2/a.jpg becomes
+                    // alarm/a.jpg.
                     System.IO.File.Copy(item, "alarm/" + words[words.Length - 1], true);
                     sql = "insert into tbl_alarm (alarm_code, alarm, file, date, time, data) values (";
                     sql = sql + "@alarm_code, ";
