@@ -44,7 +44,7 @@ Public Class frmMain
 
         Dim i, j As Integer
         Dim colR, colG, colB As Integer
-        Dim LongIt As Long = 0
+        Dim lngColorSum As Long = 0
 
         For i = 0 To imgMain.Width - 1
             For j = 0 To imgMain.Height - 1
@@ -52,23 +52,22 @@ Public Class frmMain
                 colG = imgMain.GetPixel(i, j).G
                 colB = imgMain.GetPixel(i, j).B
 
-                LongIt = colR + colG + colB
+                lngColorSum = colR + colG + colB
 
                 ' The band is strict on both ends. A min or max of 0 or less leaves every pixel
                 ' unchanged.
                 If intScaleMin > 0 And intScaleMax > 0 Then
                     If strStyle = "BlackOnWhite" Then
-                        If LongIt > intScaleMin And LongIt < intScaleMax Then
-                            ' 255 - 255 is 0, so this is opaque black.
-                            imgMain.SetPixel(i, j, color:=Color.FromArgb(255 - 255, 255 - 255, 255 - 255))
+                        If lngColorSum > intScaleMin And lngColorSum < intScaleMax Then
+                            imgMain.SetPixel(i, j, Color.FromArgb(0, 0, 0))
                         Else
-                            imgMain.SetPixel(i, j, color:=Color.FromArgb(255, 255, 255))
+                            imgMain.SetPixel(i, j, Color.FromArgb(255, 255, 255))
                         End If
                     ElseIf strStyle = "WhiteOnBlack" Then
-                        If (LongIt > intScaleMin And LongIt < intScaleMax) Then
-                            imgMain.SetPixel(i, j, color:=Color.FromArgb(255, 255, 255))
+                        If (lngColorSum > intScaleMin And lngColorSum < intScaleMax) Then
+                            imgMain.SetPixel(i, j, Color.FromArgb(255, 255, 255))
                         Else
-                            imgMain.SetPixel(i, j, color:=Color.FromArgb(255 - 255, 255 - 255, 255 - 255))
+                            imgMain.SetPixel(i, j, Color.FromArgb(0, 0, 0))
                         End If
                     End If
                 End If
@@ -109,7 +108,7 @@ Public Class frmMain
     ''' Each call crops the file at strResultFile and overwrites it. A call with intQty 3 crops
     ''' three times, and one with 0 or less crops once.
     ''' </summary>
-    Private Sub ExtractAlarms(strResultFile As String, intQty As Integer, lngCropY As System.Int64)
+    Private Sub ExtractAlarms(strResultFile As String, intQty As Integer, lngCropY As Long)
 
         '' Crop Section
         Dim Source As Rectangle = New Rectangle(intCropX, intCropY, intCropWidth, intCropHeight)
@@ -151,7 +150,7 @@ Public Class frmMain
 
         Dim i, j As Integer
         Dim colR, colG, colB As Integer
-        Dim LongIt As Long = 0
+        Dim lngColorSum As Long = 0
 
         For i = 0 To imgMain.Width - 1
             For j = 0 To imgMain.Height - 1
@@ -159,13 +158,13 @@ Public Class frmMain
                 colG = imgMain.GetPixel(i, j).G
                 colB = imgMain.GetPixel(i, j).B
 
-                LongIt = colR + colG + colB
+                lngColorSum = colR + colG + colB
 
                 ' This rule ignores the min, max and style settings. A pixel turns black only when
                 ' red is exactly 33 and green is above 45, and every other pixel turns white. The
                 ' crop settings still apply.
                 If colR = 33 And colG > 45 Then
-                    imgMain.SetPixel(i, j, Color.FromArgb(255 - 255, 255 - 255, 255 - 255))
+                    imgMain.SetPixel(i, j, Color.FromArgb(0, 0, 0))
                 Else
                     imgMain.SetPixel(i, j, Color.FromArgb(255, 255, 255))
                 End If
@@ -210,7 +209,7 @@ Public Class frmMain
 
         Dim i, j As Integer
         Dim colR, colG, colB As Integer
-        Dim LongIt As Long = 0
+        Dim lngColorSum As Long = 0
 
         For i = 0 To imgMain.Width - 1
             For j = 0 To imgMain.Height - 1
@@ -218,19 +217,19 @@ Public Class frmMain
                 colG = imgMain.GetPixel(i, j).G
                 colB = imgMain.GetPixel(i, j).B
 
-                LongIt = colR + colG + colB
+                lngColorSum = colR + colG + colB
 
                 If strStyle = "BlackOnWhite" Then
-                    If LongIt > intScaleMin And LongIt < intScaleMax Then
-                        imgMain.SetPixel(i, j, color:=Color.FromArgb(255 - 255, 255 - 255, 255 - 255))
+                    If lngColorSum > intScaleMin And lngColorSum < intScaleMax Then
+                        imgMain.SetPixel(i, j, Color.FromArgb(0, 0, 0))
                     Else
-                        imgMain.SetPixel(i, j, color:=Color.FromArgb(255, 255, 255))
+                        imgMain.SetPixel(i, j, Color.FromArgb(255, 255, 255))
                     End If
                 ElseIf strStyle = "WhiteOnBlack" Then
-                    If (LongIt > intScaleMin And LongIt < intScaleMax) Then
-                        imgMain.SetPixel(i, j, color:=Color.FromArgb(255, 255, 255))
+                    If (lngColorSum > intScaleMin And lngColorSum < intScaleMax) Then
+                        imgMain.SetPixel(i, j, Color.FromArgb(255, 255, 255))
                     Else
-                        imgMain.SetPixel(i, j, color:=Color.FromArgb(255 - 255, 255 - 255, 255 - 255))
+                        imgMain.SetPixel(i, j, Color.FromArgb(0, 0, 0))
                     End If
                 End If
             Next
@@ -304,13 +303,10 @@ Public Class frmMain
 
 
     Private Sub GetSetting()
-        Dim _Lines As New List(Of String)
         ' A missing settings file throws here, since nothing catches errors outside the loop.
         Using sr As New StreamReader("system.ini")
             Dim _line As String = sr.ReadLine
             While Not _line Is Nothing
-                _Lines.Add(_line)
-
                 Try
                     ' Keys are matched only on their first two characters, so "mi" stands for min.
                     ' A line shorter than two characters throws here and is skipped by the Catch.
