@@ -176,10 +176,10 @@ namespace Tesseract_OCR.Tests
             var form = Form();
             Capture("Alarm_1.jpg", "W9999\nUNKNOWN");
             Call(form, "Files");
-            Call(form, "Proccess");
+            Call(form, "Process");
             Capture("Alarm_2.jpg", "");
             Call(form, "Files");
-            Call(form, "Proccess");
+            Call(form, "Process");
 
             Assert.Equal("999,1", Label());
             Assert.Equal("999,1", Label());
@@ -235,7 +235,7 @@ namespace Tesseract_OCR.Tests
             Assert.Equal("5150,1", Label());
             Capture("Alarm_2.jpg", "W5678 FAN STOP");
             Call(form, "Files");
-            Call(form, "Proccess");
+            Call(form, "Process");
             Assert.Equal("5150,1", Label());
             var rows = Alarms().Rows;
             Assert.Equal(new object[] { "5150", "Fan stopped", "(2)W5678 FAN STOP", "C:/Infinite/Alarm2/Alarm_1.jpg" }, new[] { rows[0]["alarm_code"], rows[0]["alarm"], rows[0]["data"], rows[0]["file"] });

@@ -22,7 +22,7 @@ namespace Tesseract_OCR
         string strSecs_Code = "";
         int intSecs_Code = 0;
         /// <summary>
-        /// Folder scanned for *.jpg captures at startup. Proccess treats the last listed file as
+        /// Folder scanned for *.jpg captures at startup. Process treats the last listed file as
         /// the newest capture.
         /// </summary>
         string strSourcePath = "C:/Infinite/Alarm2";
@@ -94,11 +94,11 @@ namespace Tesseract_OCR
                 }
             }
 
-            // Both are reset before Proccess. boolPopUp only becomes true when strLibraryLinkedID
+            // Both are reset before Process. boolPopUp only becomes true when strLibraryLinkedID
             // is "0".
             boolDontPushUnidentified = false;
             boolPopUp = false;
-            Proccess();
+            Process();
 
             // The window is only shown when a popup was requested. Otherwise the process ends
             // before Application.Run ever displays the form.
@@ -112,7 +112,7 @@ namespace Tesseract_OCR
         }
 
         /// <summary>
-        /// Manual run on a chosen file. It follows Proccess, but also strips the troubleshoot
+        /// Manual run on a chosen file. It follows Process, but also strips the troubleshoot
         /// fragments read from system.ini.
         /// </summary>
         private void btOCR_Click(object sender, EventArgs e)
@@ -385,7 +385,7 @@ namespace Tesseract_OCR
         }
 
         /// <summary>
-        /// Throws if the folder is missing. lstFile is sorted, so Proccess takes the last name,
+        /// Throws if the folder is missing. lstFile is sorted, so Process takes the last name,
         /// the newest.
         /// </summary>
         private void Files()
@@ -493,7 +493,7 @@ namespace Tesseract_OCR
         /// <summary>
         /// Startup run on the newest capture. It throws if lstFile is empty.
         /// </summary>
-        private void Proccess()
+        private void Process()
         {
             string strTemp;
 
