@@ -12,7 +12,6 @@ namespace Tesseract_OCR
     {
         MySqlConnection cn = new MySqlConnection("server=www.sensor-services.example;database=garnorex_sensor_data;password=YOUR_DB_PASSWORD;username=sensor_root");
         MySqlCommand cmd = new MySqlCommand();
-        string sql;
 
         MySqlDataAdapter da;
 
@@ -43,8 +42,6 @@ namespace Tesseract_OCR
                 {
                 }
             }
-
-            var str = DateTime.Now.ToString("T");
         }
 
         /// <summary>

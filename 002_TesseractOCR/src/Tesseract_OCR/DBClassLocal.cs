@@ -14,7 +14,6 @@ namespace Tesseract_OCR
         MySqlConnection cn = new MySqlConnection("server=localhost;database=infinite;password=YOUR_DB_PASSWORD;username=root");
 
         MySqlCommand cmd = new MySqlCommand();
-        string sql;
 
         MySqlDataAdapter da;
 
@@ -45,8 +44,6 @@ namespace Tesseract_OCR
                 {
                 }
             }
-
-            var str = DateTime.Now.ToString("T");
         }
 
         /// <summary>

@@ -10,14 +10,12 @@ using System.IO;
 using System.Messaging;
 using System.Data;
 using System.Text.RegularExpressions;
-using System.Data.OleDb;
 using MySql.Data.MySqlClient;
 
 namespace Tesseract_OCR
 {
     public partial class Form1 : Form
     {
-        OleDbConnection conn;
         string strReplaceTroubleshootText = "";
         string strSecs_Code = "";
         int intSecs_Code = 0;
@@ -63,7 +61,6 @@ namespace Tesseract_OCR
             string sql = "";
 
             DataTable dtSettings = new DataTable();
-            DBClass DBCls = new DBClass();
             DBClassLocal DBClsLocal = new DBClassLocal();
 
             sql = "SELECT * FROM tbl_settings";
@@ -77,8 +74,6 @@ namespace Tesseract_OCR
 
             strReplaceTroubleshootText = "";
             strLibraryLinkedID = "";
-
-            string text = File.ReadAllText("system.ini");
 
             string[] readText = File.ReadAllLines("system.ini");
 
@@ -123,7 +118,7 @@ namespace Tesseract_OCR
             {
                 Bitmap image = new Bitmap(openFileDialog.FileName);
 
-                string FileName = openFileDialog.FileName.ToString();
+                string FileName = openFileDialog.FileName;
 
                 // This tessdata path is relative to the working directory.
                 TesseractEngine ocr = new TesseractEngine(@"./tessdata", "eng", EngineMode.TesseractOnly);
@@ -136,8 +131,6 @@ namespace Tesseract_OCR
                 result.Dispose();
                 ocr.Dispose();
                 image.Dispose();
-
-                string strTest = txtResult.Text;
 
                 String replacement = " ";
                 // Line breaks collapse to single spaces so a multi-line screen compares as one
@@ -205,7 +198,6 @@ namespace Tesseract_OCR
 
                     string sql;
                     DataTable dtAlarmList = new DataTable();
-                    DBClass DBCls = new DBClass();
                     DBClassLocal DBClsLocal = new DBClassLocal();
 
                     sql = "insert into tbl_alarm (alarm_code, alarm, file, data, date, time) values (";
@@ -240,31 +232,16 @@ namespace Tesseract_OCR
                 else
                 {
                     DataTable dtAlarmList = new DataTable();
-                    DBClass DBCls = new DBClass();
                     DBClassLocal DBClsLocal = new DBClassLocal();
 
 
                     string sql = "SELECT * FROM tbl_alarm_list";
                     dtAlarmList = DBClsLocal.GetRecords(sql);
 
-
-                    int intAlarmListCount = dtAlarmList.Rows.Count;
-
                     txtResult.Text = strErase;
-
-                    string strNameOfAlarm = strErase;
-                    string strAlarmCode = strErase;
-
-                    long longValue;
-                    String stringValue;
-
-                    longValue = intSecs_Code + intAlarmListCount;
-                    stringValue = longValue.ToString();
 
                     string sqlCompareBy = "";
                     string sqlCompareValue = "";
-
-                    DataTable dtAlarmListRef = new DataTable();
 
                     DBClassLocal DBClsLocal1 = new DBClassLocal();
                     // "Code" needs an exact match in tbl_alarm_list. "Text" does a substring LIKE
@@ -378,8 +355,6 @@ namespace Tesseract_OCR
                                 new MySqlParameter("@data", "(" + strRecognizerNumber + ")" + strErase));
                         }
                     }
-
-                    strTest = "";
                 }
             }
         }
@@ -510,8 +485,6 @@ namespace Tesseract_OCR
             ocr.Dispose();
             image.Dispose();
 
-            string strTest = txtResult.Text;
-
             String replacement = " ";
             string strErase = strTemp.Trim().Replace("\r\n", replacement)
                                .Replace("\n", replacement).Replace("\r", replacement);
@@ -558,7 +531,6 @@ namespace Tesseract_OCR
                 }
 
                 DataTable dtAlarmList = new DataTable();
-                DBClass DBCls = new DBClass();
                 DBClassLocal DBClsLocal = new DBClassLocal();
 
                 string sql;
@@ -592,31 +564,16 @@ namespace Tesseract_OCR
             else
             {
                 DataTable dtAlarmList = new DataTable();
-                DBClass DBCls = new DBClass();
                 DBClassLocal DBClsLocal = new DBClassLocal();
 
 
                 string sql = "SELECT * FROM tbl_alarm_list";
                 dtAlarmList = DBClsLocal.GetRecords(sql);
 
-
-                int intAlarmListCount = dtAlarmList.Rows.Count;
-
                 txtResult.Text = strErase;
-
-                string strNameOfAlarm = strErase;
-                string strAlarmCode = strErase;
-
-                long longValue;
-                String stringValue;
-
-                longValue = intSecs_Code + intAlarmListCount;
-                stringValue = longValue.ToString();
 
                 string sqlCompareBy = "";
                 string sqlCompareValue = "";
-
-                DataTable dtAlarmListRef = new DataTable();
 
                 DBClassLocal DBClsLocal1 = new DBClassLocal();
                 if (strCompareBy == "Code")
@@ -717,8 +674,6 @@ namespace Tesseract_OCR
                             new MySqlParameter("@data", "(" + strRecognizerNumber + ")" + strErase));
                     }
                 }
-
-                strTest = "";
             }
         }
 
@@ -814,8 +769,6 @@ namespace Tesseract_OCR
                 result.Dispose();
                 ocr.Dispose();
                 image.Dispose();
-
-                string strTest = txtResult.Text;
 
                 String replacement = " ";
                 string strErase = strTemp.Trim().Replace("\r\n", replacement)
